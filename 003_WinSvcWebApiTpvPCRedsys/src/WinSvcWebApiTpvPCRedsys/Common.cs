@@ -16,8 +16,8 @@ namespace WinSvcWebApiTpvPCRedsys
             _descriptions.Add(ErroresAlerta.ExcepcionRecepcionPeticion, "Se ha producido una excepción inesperada en la recepción de la petición.");
             _descriptions.Add(ErroresAlerta.ExcepcionValidacionPeticion, "Se ha producido una excepción inesperada en la validación de la petición.");
             _descriptions.Add(ErroresAlerta.PeticionNoValida, "Petición recibida no es válida.");
-            _descriptions.Add(ErroresAlerta.ErrorComunicacionesKutxabank, "Se ha producido un error de comunicaciones con el servicio de Kutxabank.");
-            _descriptions.Add(ErroresAlerta.DenegadaKutxabank, "Kutxabank ha denegado la petición de pago.");
+            _descriptions.Add(ErroresAlerta.ErrorComunicacionesQualatro, "Se ha producido un error de comunicaciones con el servicio de Kutxabank.");
+            _descriptions.Add(ErroresAlerta.DenegadaQualatro, "Kutxabank ha denegado la petición de pago.");
             _descriptions.Add(ErroresAlerta.TransaccionEnProcesoCA, "El centro autorizador notifica que la operación se encuentra en proceso de resolución.");
             _descriptions.Add(ErroresAlerta.TransaccionFalloTecnicoCA, "Se ha producido un fallo técnico en el centro autorizador.");
             _descriptions.Add(ErroresAlerta.TransaccionDenegadaCA, "El centro autorizador notifica que la operación ha sido denegada.");

@@ -13,6 +13,7 @@ namespace WinSvcWebApiTpvPCRedsys
     {
         private HttpSelfHostServer _server = null;
         private HttpSelfHostConfiguration _config = null;
+        private System.Threading.Timer _timerCheckDLL = null;
         private IContainer components;
 
         public HttpApiTpvPCRedsys()
@@ -71,6 +72,8 @@ namespace WinSvcWebApiTpvPCRedsys
                 else
                 { 
                     WrapperDllTpvPcLatente.checkDLLlatente(null);
+                    int iPeriodo = WinSvcWebApiTpvPCRedsys.Properties.Settings.Default.TiempoComprobacionDLLTpvLatenteSegundos * 1000;
+                    _timerCheckDLL = new System.Threading.Timer(WrapperDllTpvPcLatente.checkDLLlatente, null, iPeriodo, iPeriodo);
 
                     // Create server configuration
                     UInt16 uPuertoEscucha = Convert.ToUInt16(_PuertoEscucha);
@@ -147,6 +150,12 @@ namespace WinSvcWebApiTpvPCRedsys
 
         protected override void OnStop()
         {
+            if (_timerCheckDLL != null)
+            {
+                _timerCheckDLL.Dispose();
+                _timerCheckDLL = null;
+            }
+
             if (_server != null)
             {
                 _server.CloseAsync().Wait();

@@ -2,6 +2,8 @@ using System.ServiceProcess;
 using System.Reflection;
 using log4net;
 
+[assembly: log4net.Config.XmlConfigurator]
+
 namespace WinSvcWebApiTpvPCRedsys
 {
     static class Program
