@@ -212,9 +212,9 @@ Public Class frmCfgLib
         Try
             Using _Client As New HttpClient()
 
-                Dim strUrlWS_PMS As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.URL_WS_PMS, False)
-                Dim timeOutWS_PMS As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.TIMEOUT_WS_PMS, True)
-                Dim strUrlWS_TestBBDD As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.URL_WS_TESTBBDD, False)
+                Dim strUrlWS_PMS As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.URL_CHEQUEAR_REDSYS, False)
+                Dim timeOutWS_PMS As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SEGUNDOS_TIEMPO_MAXIMO_ESPERA_RESPUESTA_TEST_URL_REDSYS, True)
+                Dim strUrlWS_TestBBDD As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.FUNCION_TEST_WS, False)
 
                 ' The setting is in seconds. A non-numeric value makes CInt throw, which ends in
                 ' the catch below.
@@ -292,7 +292,7 @@ Public Class frmCfgLib
                     Dim strFieldName As String = ""
                     Dim workNode As XmlNode = Nothing
                     Dim objauthWS_PMSRsp As New responseOperacion()
-                    For inum = 0 To Convert.ToInt32(responseOperacion.NUM_FIELDS) - 1
+                    For inum = 0 To Convert.ToInt32(responseOperacion.FIELDS_NAME.EndOfFields) - 1
                         strFieldName = [Enum].GetName(GetType(responseOperacion.FIELDS_NAME), inum)    'nombre de los campos. en realidad no lo usamos por que realmente vamos a tomar la información de su respuesta xml (por tag getelementbyname)
                         'el codigoProducto trae 2 hijos, el value="7" y el "mensaje" txtAddOnInf. hemos de recuperar estos datos del "hijo" (value + mensaje)
 
@@ -393,7 +393,7 @@ Public Class frmCfgLib
         Dim strSERVICE_NOT_INSTALLED As String
         Dim ConfigLibSrvController As System.ServiceProcess.ServiceController
         Try
-            strNomService = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.NOM_SERVICE_CONFIGLIB, False)
+            strNomService = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_SERVICIO_WINDOWS, False)
             strSERVICE_NOT_INSTALLED = "Servicio no instalado"
 
             ConfigLibSrvController = New System.ServiceProcess.ServiceController(strNomService)
@@ -426,7 +426,7 @@ Public Class frmCfgLib
 
             If Not bfSoloCheckST Then
                 ' Timeout in seconds; a non-numeric setting throws into the outer catch.
-                Dim timeoutServiceWS_PMS As TimeSpan = TimeSpan.FromSeconds(CInt(configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.TIMEOUT_AUXSERVICES, True)))
+                Dim timeoutServiceWS_PMS As TimeSpan = TimeSpan.FromSeconds(CInt(configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SEGUNDOS_TIEMPO_MAXIMO_ESPERA_ESTADO_SERVICIO, True)))
 
                 If bfWantStop Then
                     ' Only a Running, stoppable service is stopped, and only a Stopped one is

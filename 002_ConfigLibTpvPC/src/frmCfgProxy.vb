@@ -180,7 +180,7 @@ Public Class frmCfgProxy
         Dim cFunc As String = "ExecuteCambioCredencialesSrv"
         Me.Cursor = Cursors.WaitCursor
         Try
-            Dim serv As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SERVICE_NAME, False)
+            Dim serv As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_SERVICIO_WINDOWS, False)
             Dim user As String = txtCredenSrvUser.Text
             Dim pass As String = txtCredenSrvPassw.Text
 

@@ -42,13 +42,15 @@ Class SisConfigWebConfig
         Dim valDef As String = strfValDef
 
         Try
-            ' Get the AppSettings section.
-            Dim Section As NameValueCollection =
-                CType(ConfigurationManager.GetSection(strfSection), NameValueCollection)
+            ' Get the AppSettings section, read from the file that SaveKey writes, so that what it
+            ' or the ConfigEditor saved is seen (RefreshSection does not re-read it under Mono).
+            Dim map As New ExeConfigurationFileMap With {.ExeConfigFilename = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+            Dim Section As KeyValueConfigurationCollection =
+                CType(ConfigurationManager.OpenMappedExeConfiguration(map, ConfigurationUserLevel.None).GetSection(strfSection), AppSettingsSection).Settings
 
             If Section(key) Is Nothing = False Then
                 ' Display the key and value pair if the KeyValuePair exists.
-                sVal = Section(key).ToString
+                sVal = Section(key).Value
             Else
                 ' Add the KeyValuePair if it does not exist.
                 sVal = valDef
