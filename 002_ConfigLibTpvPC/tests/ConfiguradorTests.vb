@@ -10,6 +10,7 @@ Public Class ConfiguradorTests
 
     Public Sub New()
         Instalacion.SetPM("TRAZAS_ACTIVAS", "0")
+        Instalacion.Desinstalar()
         _main = New MainMDI()
         _main.Show()
         Application.DoEvents()
@@ -32,17 +33,6 @@ Public Class ConfiguradorTests
             Return DirectCast(_main.TabControlOperaciones.TabPages(1).Controls(0), frmCfgProxy)
         End Get
     End Property
-
-    Private Shared Function StartService() As Process
-        Dim psi As New ProcessStartInfo("mono-service", "-l:" & Instalacion.Root & "/svc.lock -d:" & Instalacion.Root & " WinSvcWebApiTpvPCRedsys.exe") With {.UseShellExecute = False}
-        psi.EnvironmentVariables("TPVPC_PINPAD") = "AUTORIZADA"
-        Process.Start(psi).WaitForExit()
-        For i As Integer = 1 To 100
-            If File.Exists(Instalacion.ServiceLog) AndAlso File.ReadAllText(Instalacion.ServiceLog).Contains("Sirviendo peticiones") Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Return Process.GetProcessById(CInt(File.ReadAllText(Instalacion.Root & "/svc.lock").Trim()))
-    End Function
 
     <Fact>
     Public Sub StartShowsTheTabsTheServiceValuesAndWritesOwnDefaults()
@@ -79,16 +69,17 @@ Public Class ConfiguradorTests
         CfgLib.txtTerminal.Text = "3"
         CfgLib.txtCom2Digits.Text = "12"
         Instalacion.CallPrivate(CfgLib, "txtCom2Digits_Leave", Nothing, EventArgs.Empty)
-        Using d As New Dialogs(DialogResult.Yes, DialogResult.OK, DialogResult.No, DialogResult.No)
+        Instalacion.Bat("sc_instalador.bat")
+        Using d As New Dialogs(DialogResult.Yes)
             CfgLib.btnSavePMLib.PerformClick()
-            Assert.Contains("Guardar config: Parámetros guardados correctamente.", d.Seen)
+            Assert.Equal({"Guardar config: Parámetros guardados correctamente.", "Estado del servicio: Estado: 'Stopped'.", "Estado del servicio: Estado: 'Running'."}, d.Seen.Skip(1).ToArray())
         End Using
         Assert.Equal("999008881", Instalacion.ServiceSetting("CodComercio"))
         Assert.Equal("3", Instalacion.ServiceSetting("Terminal"))
         Assert.Equal("COM12:,19200,N,8,1", Instalacion.ServiceSetting("PuertoComunicaciones"))
 
-        Dim svc As Process = StartService()
         Try
+            Instalacion.WaitFor(Function() File.Exists(Instalacion.ServiceLog) AndAlso File.ReadAllText(Instalacion.ServiceLog).Contains("Sirviendo peticiones"))
             Assert.Contains("'Comercio' ha cambiado [] => [999008881]", File.ReadAllText(Instalacion.ServiceLog))
             Dim target As New HttpListener()
             Dim url As String = "http://127.0.0.1:" & Instalacion.FreePort() & "/"
@@ -106,8 +97,7 @@ Public Class ConfiguradorTests
                 Assert.Contains("No se pudo conectar", d.Seen(1))
             End Using
         Finally
-            Process.Start("kill", "-TERM " & svc.Id).WaitForExit()
-            svc.WaitForExit(10000)
+            Instalacion.Desinstalar()
         End Try
         Using d As New Dialogs()
             Proxy.btnCheckRedsys.PerformClick()

@@ -35,6 +35,36 @@ Public Class Instalacion
         SetPM("LIBRERIA_ALERTA_RUTA_INSTALACION", Root & "/")
         configDefs.SaveLibPM("PuertoEscucha", Port.ToString())
         Environment.SetEnvironmentVariable("MONO_PATH", OutDir)
+        Environment.SetEnvironmentVariable("TPVPC_SERVICIOS", Servicios)
+    End Sub
+
+    Public Shared ReadOnly Property Servicios As String
+        Get
+            Return Path.Combine(Root, "servicios")
+        End Get
+    End Property
+
+    ''' <summary>Runs a batch beside the service and waits for it, as the installer is run.</summary>
+    Public Shared Sub Bat(name As String)
+        Process.Start(Path.Combine(Root, name)).WaitForExit()
+    End Sub
+
+    ''' <summary>Uninstalls the service, if it is installed, and waits for its process to end.</summary>
+    Public Shared Sub Desinstalar()
+        Dim lock As String = Path.Combine(Servicios, "Http_TpvPC_Redsys.lock")
+        If File.Exists(Path.Combine(Servicios, "Http_TpvPC_Redsys.exe")) Then Bat("sc_desinstalador.bat")
+        WaitFor(Function() Not File.Exists(lock) OrElse Not Directory.Exists("/proc/" & File.ReadAllText(lock).Trim()))
+    End Sub
+
+    Public Shared Sub WaitFor(condition As Func(Of Boolean))
+        For i As Integer = 1 To 150
+            Try
+                If condition() Then Return
+            Catch ex As IOException
+            End Try
+            Threading.Thread.Sleep(100)
+        Next
+        Throw New TimeoutException()
     End Sub
 
     Public Shared Sub SetPM(key As String, value As String)
