@@ -20,17 +20,21 @@ Public Class ConfiguradorTests
         _main.Dispose()
     End Sub
 
+    ''' <summary>The form on tab i, with that tab selected as a person would select it.</summary>
+    Private Function Tab(Of T As Form)(i As Integer) As T
+        _main.TabControlOperaciones.SelectedIndex = i
+        Return DirectCast(_main.TabControlOperaciones.TabPages(i).Controls(0), T)
+    End Function
+
     Private ReadOnly Property CfgLib As frmCfgLib
         Get
-            _main.TabControlOperaciones.SelectedIndex = 0
-            Return DirectCast(_main.TabControlOperaciones.TabPages(0).Controls(0), frmCfgLib)
+            Return Tab(Of frmCfgLib)(0)
         End Get
     End Property
 
     Private ReadOnly Property Proxy As frmCfgProxy
         Get
-            _main.TabControlOperaciones.SelectedIndex = 1
-            Return DirectCast(_main.TabControlOperaciones.TabPages(1).Controls(0), frmCfgProxy)
+            Return Tab(Of frmCfgProxy)(1)
         End Get
     End Property
 

@@ -90,10 +90,6 @@ Public Class Instalacion
     Public Shared Function CallPrivate(target As Object, method As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
     End Function
-
-    Public Shared Function Ctl(Of T As Control)(container As Control, name As String) As T
-        Return DirectCast(container.Controls.Find(name, True)(0), T)
-    End Function
 End Class
 
 <CollectionDefinition("Configurador")>

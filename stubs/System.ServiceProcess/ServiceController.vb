@@ -77,7 +77,6 @@ Public Class ServiceController
     End Sub
 
     Public Sub [Stop]()
-        Exe()
         If Status <> ServiceControllerStatus.Running Then Throw New InvalidOperationException("The service cannot accept control messages at this time.")
         Process.Start("kill", "-TERM " & Pid()).WaitForExit()
     End Sub

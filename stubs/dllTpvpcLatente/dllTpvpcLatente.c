@@ -11,6 +11,7 @@
  * Build: gcc -shared -fPIC -o libdllTpvpcLatente.so dllTpvpcLatente.c
  */
 #include <pthread.h>
+#include <stdarg.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -87,9 +88,18 @@ static void resultado_de(const char *what, operacion *op)
     }
 }
 
-static int escribir_operacion(char *out, size_t n, const char *tipo, const operacion *op)
+/* Appends to out (size n) at *len; *len keeps the length the text would have untruncated. */
+static void anadir(char *out, int n, int *len, const char *fmt, ...)
 {
-    return snprintf(out, n,
+    va_list args;
+    va_start(args, fmt);
+    *len += vsnprintf(out + (*len < n ? *len : 0), *len < n ? (size_t)(n - *len) : 0, fmt, args);
+    va_end(args);
+}
+
+static void escribir_operacion(char *out, int n, int *len, const char *tipo, const operacion *op)
+{
+    anadir(out, n, len,
         "<%s><tipoPago>PAGO</tipoPago><importe>%s</importe><moneda>978</moneda>"
         "<tarjetaComercioRecibo>************0000</tarjetaComercioRecibo><tarjetaClienteRecibo>************0000</tarjetaClienteRecibo>"
         "<tarjeta>************0000</tarjeta><comercio>%s</comercio><terminal>%s</terminal><pedido>%s</pedido>"
@@ -136,10 +146,10 @@ int fnDllOperPinPad(const char *cImporte, const char *cFactura, const char *cTip
     pthread_mutex_unlock(&lock);
     if (timeout) return -2;
 
-    len = snprintf(cXMLResp, iTamMaxResp, "<Operaciones>");
-    len += escribir_operacion(cXMLResp + len, len < iTamMaxResp ? iTamMaxResp - len : 0, "resultadoOperacion", &op);
-    len += snprintf(cXMLResp + (len < iTamMaxResp ? len : 0), len < iTamMaxResp ? iTamMaxResp - len : 0,
-                    "<version>1.0</version></Operaciones>");
+    len = 0;
+    anadir(cXMLResp, iTamMaxResp, &len, "<Operaciones>");
+    escribir_operacion(cXMLResp, iTamMaxResp, &len, "resultadoOperacion", &op);
+    anadir(cXMLResp, iTamMaxResp, &len, "<version>1.0</version></Operaciones>");
     if (len >= iTamMaxResp) { cXMLResp[0] = '\0'; return -17; }
     return 0;
 }
@@ -154,15 +164,16 @@ int fnDllOperConsulta(const char *cNumPedido, const char *cRTS, const char *cFac
     if (!iniciada) return -1;
     if (cXMLResp == NULL || iTamMaxResp <= 0) return -17;
     xml_text(factura, sizeof factura, cFactura);
-    len = snprintf(cXMLResp, iTamMaxResp, "<consultas><resultadoConsulta>");
+    len = 0;
+    anadir(cXMLResp, iTamMaxResp, &len, "<consultas><resultadoConsulta>");
     pthread_mutex_lock(&lock);
     for (i = 0; i < nops; i++) {
         if (strcmp(ops[i].factura, factura) != 0) continue;
         n++;
-        len += escribir_operacion(cXMLResp + (len < iTamMaxResp ? len : 0), len < iTamMaxResp ? iTamMaxResp - len : 0, "operacion", &ops[i]);
+        escribir_operacion(cXMLResp, iTamMaxResp, &len, "operacion", &ops[i]);
     }
     pthread_mutex_unlock(&lock);
-    len += snprintf(cXMLResp + (len < iTamMaxResp ? len : 0), len < iTamMaxResp ? iTamMaxResp - len : 0,
+    anadir(cXMLResp, iTamMaxResp, &len,
                     "<numoperaciones>%d</numoperaciones><numpagina>1</numpagina><totalpaginas>1</totalpaginas>"
                     "<comercio>%s</comercio><timestamp>%ld</timestamp><firma></firma></resultadoConsulta>"
                     "<version>1.0</version></consultas>", n, comercio, (long)time(NULL));
