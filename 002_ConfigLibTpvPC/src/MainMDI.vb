@@ -91,6 +91,9 @@ Public Class MainMDI
                 If hideMe Then
                     f.Visible = False
                 End If
+                ' Pending window messages run before the wait, so the form hides and an open menu
+                ' lets go of the pointer.
+                Application.DoEvents()
                 ' Standard output is read to the end before waiting, so the child is not held up
                 ' by a full output pipe.
                 procRunner.StandardOutput.ReadToEnd()
