@@ -1,6 +1,4 @@
-Imports System.Configuration
 Imports System.Net
-Imports ConfigLibTpvPC.SistemaConfiguracion
 
 <Collection("Configurador")>
 Public Class ConfiguradorTests

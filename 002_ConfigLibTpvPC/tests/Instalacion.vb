@@ -31,7 +31,6 @@ Public Class Instalacion
         Dim appSettings As XmlElement = doc.CreateElement("appSettings")
         doc.DocumentElement.PrependChild(appSettings)
         doc.Save(OwnConfig)
-        ConfigurationManager.RefreshSection("appSettings")
         SetPM("LIBRERIA_ALERTA_RUTA_INSTALACION", Root & "/")
         configDefs.SaveLibPM("PuertoEscucha", Port.ToString())
         Environment.SetEnvironmentVariable("MONO_PATH", OutDir)
