@@ -33,6 +33,7 @@ Public Class Instalacion
         doc.Save(OwnConfig)
         SetPM("LIBRERIA_ALERTA_RUTA_INSTALACION", Root & "/")
         configDefs.SaveLibPM("PuertoEscucha", Port.ToString())
+        configDefs.SaveLibPM("DestinosTestCnx", "127.0.0.1")
         Environment.SetEnvironmentVariable("MONO_PATH", OutDir)
         Environment.SetEnvironmentVariable("TPVPC_SERVICIOS", Servicios)
     End Sub

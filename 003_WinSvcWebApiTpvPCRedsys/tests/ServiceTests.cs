@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
@@ -197,8 +199,10 @@ namespace WinSvcWebApiTpvPCRedsys.Tests
             Assert.Equal("T1", (string)rsp.Element("respuestaHost").Element("factura"));
 
             rsp = Pay("TIMEOUT:DENEGADA", "<requestOperacion><importe>5.00</importe><factura>T2</factura></requestOperacion>");
-            Assert.NotEqual("AC0001", RunningService.Code(rsp));
+            Assert.Equal("DLL0002", RunningService.Code(rsp));
             Assert.Null(rsp.Element("respuestaHost"));
+
+            Assert.Equal("DLL0002", RunningService.Code(Pay("TIMEOUT", "<requestOperacion><importe>5.00</importe><factura>T3</factura></requestOperacion>")));
         }
 
         [Fact]
@@ -219,20 +223,64 @@ namespace WinSvcWebApiTpvPCRedsys.Tests
         }
 
         [Fact]
-        public void RequestWhileAnotherIsInProgressAnswersAL0002()
+        public void WhileASaleIsInProgressAnotherAnswersAL0002AndThePeriodicCheckLeavesTheLibraryAlone()
         {
             Environment.SetEnvironmentVariable("TPVPC_PINPAD", "AUTORIZADA");
             Environment.SetEnvironmentVariable("TPVPC_PINPAD_SEGUNDOS", "3");
+            RunningService.Log.Clear();
             Task<XElement> first = Task.Run(() => _svc.Post("Venta", Venta));
-            System.Threading.Thread.Sleep(700);
+            System.Threading.SpinWait.SpinUntil(() => RunningService.Logged().Contains("Petición correcta"), 5000);
             XElement second = _svc.Post("Venta", Venta);
             Assert.Equal("AL0002", RunningService.Code(second));
+            WrapperDllTpvPcLatente._Comercio = "otro";
+            RunningService.Log.Clear();
+            WrapperDllTpvPcLatente.checkDLLlatente(null);
+            Assert.DoesNotContain("por rutina de restauración", RunningService.Logged());
             Assert.Equal("AC0000", RunningService.Code(first.Result));
+        }
+
+        private class UnreadableContent : HttpContent
+        {
+            protected override Task SerializeToStreamAsync(Stream stream, TransportContext context)
+            {
+                throw new IOException("El cliente se ha desconectado");
+            }
+
+            protected override bool TryComputeLength(out long length)
+            {
+                length = 0;
+                return false;
+            }
+        }
+
+        [Fact]
+        public void RequestWhoseBodyCannotBeReadLeavesTheNextOneFree()
+        {
+            HttpResponseMessage failed = new VentaController().Post(new HttpRequestMessage { Content = new UnreadableContent() });
+            Assert.Equal("AL0100", RunningService.Code(XElement.Parse(failed.Content.ReadAsStringAsync().Result)));
+            Assert.Equal("AC0000", RunningService.Code(Pay("AUTORIZADA")));
+        }
+
+        private string AllowedOrigin(string origin)
+        {
+            var request = new HttpRequestMessage(HttpMethod.Post, "http://localhost:" + _svc.Port + "/Venta") { Content = new StringContent("<otra/>") };
+            request.Headers.Add("Origin", origin);
+            IEnumerable<string> allowed;
+            return new HttpClient().SendAsync(request).Result.Headers.TryGetValues("Access-Control-Allow-Origin", out allowed) ? allowed.Single() : null;
+        }
+
+        [Fact]
+        public void OnlyTheConfiguredOriginsMayCallFromABrowser()
+        {
+            Settings.Default["OrigenesCors"] = "http://tpv.example, http://caja.example";
+            Assert.Equal("http://caja.example", AllowedOrigin("http://caja.example"));
+            Assert.Null(AllowedOrigin("http://otro.example"));
         }
 
         [Fact]
         public void TestCnxRedsysAnswersOkOnlyWhenTheUrlIsServed()
         {
+            Settings.Default["DestinosTestCnx"] = "tpvpc-i.redsys.es,127.0.0.1";
             string url = "http://127.0.0.1:" + RunningService.FreePort() + "/";
             var target = new HttpListener();
             target.Prefixes.Add(url);
@@ -250,6 +298,7 @@ namespace WinSvcWebApiTpvPCRedsys.Tests
         [Theory]
         [InlineData("<requestOperacion></requestOperacion>", "Falta el parámetro obligatorio 'url'.")]
         [InlineData("<requestOperacion><url>ftp://127.0.0.1/</url></requestOperacion>", "no es una dirección http o https válida")]
+        [InlineData("<requestOperacion><url>http://localhost:1/</url></requestOperacion>", "El destino 'localhost' del parámetro 'url' no está en 'DestinosTestCnx'.")]
         [InlineData("no xml", "excepción validando la petición")]
         public void TestCnxRedsysRejectsABadUrl(string body, string reason)
         {

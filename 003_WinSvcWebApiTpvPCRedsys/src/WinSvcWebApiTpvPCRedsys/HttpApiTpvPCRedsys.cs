@@ -86,7 +86,7 @@ namespace WinSvcWebApiTpvPCRedsys
                     {
 
                         _config = new HttpSelfHostConfiguration(strURINotif);
-                        _config.EnableCors(new EnableCorsAttribute("*", "*", "*"));
+                        _config.EnableCors(new EnableCorsOrigenesAttribute());
                         _config.Routes.MapHttpRoute(
                             name: "DefaultApi",
                             routeTemplate: "{controller}/{id}",

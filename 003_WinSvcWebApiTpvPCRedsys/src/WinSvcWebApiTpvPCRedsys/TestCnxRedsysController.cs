@@ -8,7 +8,7 @@ using System.Web.Http.Cors;
 
 namespace WinSvcWebApiTpvPCRedsys
 {
-    [EnableCorsAttribute("*", "*", "*")]
+    [EnableCorsOrigenes]
     public class TestCnxRedsysController : ApiController
     {
 
@@ -36,6 +36,13 @@ namespace WinSvcWebApiTpvPCRedsys
 					|| (destino.Scheme != Uri.UriSchemeHttp && destino.Scheme != Uri.UriSchemeHttps))
 				{
 					strMsgError = "El parámetro 'url' no es una dirección http o https válida.";
+					Common.set_resultado("KO", strMsgError, ref Respuesta.resultado);
+					Program.log.Warn("Petición no válida. " + strMsgError);
+				}
+				else if (!Array.Exists(Properties.Settings.Default.DestinosTestCnx.Split(','),
+					destino_permitido => string.Equals(destino_permitido.Trim(), destino.Host, StringComparison.OrdinalIgnoreCase)))
+				{
+					strMsgError = "El destino '" + destino.Host + "' del parámetro 'url' no está en 'DestinosTestCnx'.";
 					Common.set_resultado("KO", strMsgError, ref Respuesta.resultado);
 					Program.log.Warn("Petición no válida. " + strMsgError);
 				}

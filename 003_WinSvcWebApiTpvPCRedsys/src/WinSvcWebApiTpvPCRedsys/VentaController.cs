@@ -13,13 +13,14 @@ using System.Threading;
 
 namespace WinSvcWebApiTpvPCRedsys
 {
-    [EnableCors(origins: "*", headers: "*", methods: "*")]
+    [EnableCorsOrigenes]
     public class VentaController : ApiController
     {
 
         //Al tratarse de un recurso compartido, se necesitan mecanismos de sincronización
         //para la atención de las peticiones
-        private static Mutex mut = new Mutex();
+        //(también la rutina periódica de comprobación de la librería)
+        internal static Mutex mut = new Mutex();
 
         /// <summary>
         /// Permite validar una petición de la aplicación cliente
@@ -185,8 +186,8 @@ namespace WinSvcWebApiTpvPCRedsys
                         if (RCConsulta != 0)
                         {
                             //La consulta tuvo errores, se devuelve el codigo generado
-                            Common.set_resultado("DLL" + Math.Abs(RC).ToString("D").PadLeft(4, '0'),
-                                                 TpvPcLatente.get_error_description_fnDllOperPinpad(RC),
+                            Common.set_resultado("DLL" + Math.Abs(RCConsulta).ToString("D").PadLeft(4, '0'),
+                                                 TpvPcLatente.get_error_description_fnDllOperPinpad(RCConsulta),
                                                  ref Respuesta.resultado);
 
                         }
@@ -205,6 +206,11 @@ namespace WinSvcWebApiTpvPCRedsys
                             consultas respuesta = (consultas)backresultserializer.Deserialize(backresult);
 
                             Program.log.Debug(sbLatenteResponseXML.ToString());
+
+                            //Si no se encuentra la operación autorizada, se devuelve el error de 'Timeout'
+                            Common.set_resultado("DLL" + Math.Abs(RC).ToString("D").PadLeft(4, '0'),
+                                                 TpvPcLatente.get_error_description_fnDllOperPinpad(RC),
+                                                 ref Respuesta.resultado);
 
                             if (respuesta.resultadoConsulta.numoperaciones != "0")
                             {
@@ -431,9 +437,9 @@ namespace WinSvcWebApiTpvPCRedsys
                 }
                 else
                 {
-                    string RequestContent = PeticionVenta.Content.ReadAsStringAsync().Result;
-
                     bMutexTaken = true;
+
+                    string RequestContent = PeticionVenta.Content.ReadAsStringAsync().Result;
 
                     Program.log.Info("=>Recibida petición de aplicación cliente");
                     Program.log.Info("\r\n" + RequestContent);

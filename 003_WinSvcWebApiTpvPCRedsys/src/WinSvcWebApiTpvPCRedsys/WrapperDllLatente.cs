@@ -126,6 +126,12 @@ namespace WinSvcWebApiTpvPCRedsys
 
         public static void checkDLLlatente(Object dataInfo)
         {
+            //Con una operación en curso la librería no se toca: se comprobará en la siguiente ejecución
+            if (!VentaController.mut.WaitOne(0))
+            {
+                return;
+            }
+
             try
             {
                 //Esta rutina se ejecuta periodicamente para verificar el estado en que se encuentra la librería TpvPcLatente.dll
@@ -163,6 +169,10 @@ namespace WinSvcWebApiTpvPCRedsys
             catch (Exception ex)
             {
                 Program.log.Error("Se ha producido una excepción efectuando el test de la librería 'TpvPcLatente'. " + ex.ToString());
+            }
+            finally
+            {
+                VentaController.mut.ReleaseMutex();
             }
         }
 

@@ -84,5 +84,23 @@ namespace WinSvcWebApiTpvPCRedsys.Properties {
                 return ((int)(this["TiempoComprobacionDLLTpvLatenteSegundos"]));
             }
         }
+        
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("")]
+        public string OrigenesCors {
+            get {
+                return ((string)(this["OrigenesCors"]));
+            }
+        }
+        
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("tpvpc-i.redsys.es")]
+        public string DestinosTestCnx {
+            get {
+                return ((string)(this["DestinosTestCnx"]));
+            }
+        }
     }
 }
