@@ -156,7 +156,7 @@ Public Class frmConfigEditor
                         Next
                     End If
 
-                Else
+                ElseIf conf.NodeType = XmlNodeType.Element Then
                     'Mira si tiene hijos
                     Dim sectionNodes = doc.SelectNodes("configuration/" + conf.Name + "/add") 'syntaxis XPath. Select XMLNodeList - Obtiene la colección de nodos del conf.Name
                     ' Top-level elements with no "add" children do not appear in the grid.
@@ -191,12 +191,12 @@ Public Class frmConfigEditor
                                     Continue For
                                 End If
                             End If
-                            ' The grid property name is the section path with "/add" swapped for
-                            ' the key, e.g. "configuration/appSettings/add" and key "Timeout" give
+                            ' The grid property name is the section path with its last "/add" swapped
+                            ' for the key, e.g. "configuration/appSettings/add" and key "Timeout" give
                             ' "configuration/appSettings/Timeout". RepopulateXmlSection rebuilds
                             ' this same string to find the edited value, so both must stay in
                             ' step.
-                            selectNode = Replace(m_lstSeccXML2Select(j), "/add", "/" + KeyName)    ' para seleccionar la posicion,clave-valor
+                            selectNode = m_lstSeccXML2Select(j).Remove(m_lstSeccXML2Select(j).LastIndexOf("/add")) + "/" + KeyName    ' para seleccionar la posicion,clave-valor
 
                             Dim _category As String = ""
 
@@ -334,7 +334,11 @@ Public Class frmConfigEditor
         End If
         m_bCambiosPendientes = False          ' Si se ha salvado el anterior estado antes de recargar o se ha ignorado provoca la pérdida desde aquí.
 
-        Me.ctlGridPropiedades.SelectedObject = LoadConfiguration(ConfigFilename, txtBoxFilter.Text)
+        Try
+            Me.ctlGridPropiedades.SelectedObject = LoadConfiguration(ConfigFilename, txtBoxFilter.Text)
+        Catch ex As Exception
+            MessageBox.Show("Error al cargar fichero de configuración: " & ex.Message, "Configuración", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End Try
     End Sub
 
     Private Sub ctlGridPropiedades_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctlGridPropiedades.Click

@@ -17,11 +17,12 @@ Public Class frmConfigEditorTests
   </appSettings>
   <startup><supportedRuntime version=""v4.0"" /></startup>
   <grupo><opciones><add key=""Modo"" value=""Real"" /></opciones></grupo>
+  <addenda><add key=""Nota"" value=""uno"" /></addenda>
 </configuration>"
 
-    Private Shared Function WriteConfig() As String
+    Private Shared Function WriteConfig(Optional xml As String = CONFIG_XML) As String
         Dim f As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".exe.config")
-        File.WriteAllText(f, CONFIG_XML)
+        File.WriteAllText(f, xml)
         Return f
     End Function
 
@@ -40,7 +41,7 @@ Public Class frmConfigEditorTests
             frm.ConfigFilename = f
             frm.Show()
             Dim config = DirectCast(Grid(frm).SelectedObject, CustomClass)
-            Assert.Equal({"grupo-opciones", "appSettings", "appSettings"}, config.GetProperties().Cast(Of PropertyDescriptor)().Select(Function(p) p.Category).ToArray())
+            Assert.Equal({"grupo-opciones", "appSettings", "appSettings", "addenda"}, config.GetProperties().Cast(Of PropertyDescriptor)().Select(Function(p) p.Category).ToArray())
 
             frm.txtBoxFilter.Text = "modo"
             config = DirectCast(Grid(frm).SelectedObject, CustomClass)
@@ -58,10 +59,10 @@ Public Class frmConfigEditorTests
     <Fact>
     Public Sub LoadKeepsOnlyKeyValueEntriesOfSectionsWithAddChildrenAndTypesBooleans()
         Using frm As New frmConfigEditor()
-            Dim config = frm.LoadConfiguration(WriteConfig())
-            ' startup has no add children, the section outside a sectionGroup is not declared
-            ' as a category, and entries without key or value are skipped.
-            Assert.Equal({"configuration/grupo/opciones/Modo", "configuration/appSettings/TRAZAS_ACTIVAS", "configuration/appSettings/Habilitado"}, Names(config))
+            Dim config = frm.LoadConfiguration(WriteConfig(CONFIG_XML.Replace("<configuration>", "<configuration><!-- comentario -->")))
+            ' The comment and startup (no add children) are passed over, the section outside a
+            ' sectionGroup is not declared as a category, and entries without key or value are skipped.
+            Assert.Equal({"configuration/grupo/opciones/Modo", "configuration/appSettings/TRAZAS_ACTIVAS", "configuration/appSettings/Habilitado", "configuration/addenda/Nota"}, Names(config))
             Assert.Equal(GetType(Boolean), config("configuration/appSettings/Habilitado").PropertyType)
             Assert.Equal(GetType(String), config("configuration/appSettings/TRAZAS_ACTIVAS").PropertyType)
             Assert.Equal("activar servicio", config("configuration/appSettings/Habilitado").Description)
@@ -87,6 +88,7 @@ Public Class frmConfigEditorTests
         Using frm As New frmConfigEditor()
             Dim config = frm.LoadConfiguration(f)
             config("configuration/appSettings/Habilitado").SetValue(Nothing, False)
+            config("configuration/addenda/Nota").SetValue(Nothing, "dos")
             Dim edited As New CustomClass()
             For Each p As CustomClass.DynamicProperty In config.GetProperties()
                 Dim desc As String = If(p.Name.EndsWith("Habilitado"), "nuevo texto", If(p.Name.EndsWith("Modo"), "sin atributo", p.Description))
@@ -102,5 +104,24 @@ Public Class frmConfigEditorTests
         Assert.Equal("False", hab.Attributes("value").Value)
         Assert.Equal("nuevo texto", hab.Attributes("description").Value)
         Assert.Null(doc.SelectSingleNode("configuration/grupo/opciones/add[@key='Modo']").Attributes("description"))
+        Assert.Equal("dos", doc.SelectSingleNode("configuration/addenda/add[@key='Nota']").Attributes("value").Value)
+    End Sub
+
+    <Fact>
+    Public Sub FilteringWithNoFileShowsTheLoadError()
+        Dim seen As String = ""
+        Using frm As New frmConfigEditor(), closer As New Timer With {.Interval = 50}
+            AddHandler closer.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name = "MessageBoxForm").ToArray()
+                        seen = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f))
+                        f.DialogResult = DialogResult.OK
+                    Next
+                End Sub
+            closer.Start()
+            frm.ConfigFilename = ""
+            frm.txtBoxFilter.Text = "modo"
+        End Using
+        Assert.StartsWith("Error al cargar fichero de configuración: ", seen)
     End Sub
 End Class
