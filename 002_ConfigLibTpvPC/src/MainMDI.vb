@@ -94,8 +94,9 @@ Public Class MainMDI
                 ' Pending window messages run before the wait, so the form hides and an open menu
                 ' lets go of the pointer.
                 Application.DoEvents()
-                ' Standard output is read to the end before waiting, so the child is not held up
-                ' by a full output pipe.
+                ' Standard error is drained in the background and standard output read to the end
+                ' before waiting, so the child is not held up by a full pipe.
+                procRunner.BeginErrorReadLine()
                 procRunner.StandardOutput.ReadToEnd()
                 procRunner.WaitForExit()
                 sRet = True

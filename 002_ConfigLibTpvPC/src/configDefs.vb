@@ -198,9 +198,9 @@ Friend Class configDefs
             If Nodo Is Nothing = False AndAlso Nodo.ChildNodes.Count <> 0 Then
                 For i As Integer = 0 To Nodo.ChildNodes.Count - 1
                     Dim NodoCampo As XmlNode = Nodo.ChildNodes(i)
-                    If NodoCampo Is Nothing = False Then
-                        ' Each child must carry a name attribute; one without it ends the loop
-                        ' through the catch.
+                    If NodoCampo Is Nothing = False AndAlso NodoCampo.NodeType = XmlNodeType.Element Then
+                        ' Comments are passed over. Each setting must carry a name attribute; one
+                        ' without it ends the loop through the catch.
                         Dim nombre As String = NodoCampo.Attributes.GetNamedItem("name").Value
 
                         Dim valor As String = ""    'Si no hay VALUE le asignamos EMPTY

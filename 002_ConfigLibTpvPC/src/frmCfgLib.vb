@@ -241,7 +241,7 @@ Public Class frmCfgLib
 
                 _Client.Timeout = currentTimeOutWS
                 _Client.BaseAddress = New Uri(m_URL_TestCnxRedsys)
-                m_sTTakenCallWS.Start()
+                m_sTTakenCallWS.Restart()
                 ' .Result blocks the UI thread until the reply arrives or the timeout expires.
                 ' Failures come wrapped in AggregateException, which is why the handler shows
                 ' InnerException. Posting to "" sends to BaseAddress itself.
@@ -452,6 +452,8 @@ Public Class frmCfgLib
             MessageBox.Show(ex.Message, "Estado del servicio - ERROR ", MessageBoxButtons.OK, MessageBoxIcon.Error)
             MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorBase & ex.ToString())
 
+        Finally
+            If ConfigLibSrvController IsNot Nothing Then ConfigLibSrvController.Dispose()
         End Try
     End Sub
     Private Sub btnUninstallSrv_Click(sender As Object, e As EventArgs) Handles btnUninstallSrv.Click
@@ -550,9 +552,8 @@ Public Class frmCfgLib
                 delimiter = New String(0) {":"}
                 varArray = myString.Split(delimiter, StringSplitOptions.None)
                 ' Only the text between the first and second ':' is kept. For example, 'COM3:9600'
-                ' with digits '12' gives 'COM12:9600'. txtPuertoCOM must already hold a ':' for
-                ' index 1 to exist.
-                myString = "COM" + myString2 + ":" + varArray(1)
+                ' with digits '12' gives 'COM12:9600'. With no ':' in txtPuertoCOM it gives 'COM12:'.
+                myString = "COM" + myString2 + ":" + If(varArray.Length > 1, varArray(1), "")
                 txtPuertoCOM.Text = myString
             End If
         End Sub

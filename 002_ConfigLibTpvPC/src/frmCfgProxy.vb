@@ -202,9 +202,11 @@ Public Class frmCfgProxy
             psi.Arguments = loArgs
             psi.WindowStyle = ProcessWindowStyle.Normal
 
-            ' Process.Start returns once the batch is launched; this method does not wait for it
-            ' to finish or check its exit code.
-            Dim foProcess As Process = Process.Start(psi)
+            ' The batch is waited for, so the service starts with the new account; its exit code
+            ' is not checked.
+            Using foProcess As Process = Process.Start(psi)
+                foProcess.WaitForExit()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -339,7 +341,11 @@ Public Class frmCfgProxy
             psi.Arguments = loArgs
             psi.WindowStyle = ProcessWindowStyle.Normal
 
-            Dim foProcess As Process = Process.Start(psi)
+            ' A change is waited for, so the service restarts with it; INFO, which waits for a key,
+            ' is not.
+            Using foProcess As Process = Process.Start(psi)
+                If op <> OPCION_PROXY.INFO Then foProcess.WaitForExit()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -93,7 +93,6 @@ Public Class HostTests
             _proxy.btnInstallSrvCredenciales.PerformClick()
             Assert.Equal({"Estado del servicio: Estado: 'Stopped'.", "Estado del servicio: Estado: 'Running'."}, d.Seen.Skip(1).ToArray())
         End Using
-        Instalacion.WaitFor(Function() File.Exists(Registro & ".user"))
         Assert.Equal(".\pos", File.ReadAllText(Registro & ".user").Trim())
         Assert.Equal(".\pos", configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.CREDENCIALES_SRV_USUARIO))
         Dim black As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.CREDENCIALES_SRV_PASSWORD)
@@ -133,7 +132,6 @@ Public Class HostTests
             Assert.Equal({"Confirmar: El servicio se detendrá y se volverá a iniciar tras la ejecución de la orden. ¿Ejecutar MANUAL_PROXY?",
                           "Estado del servicio: Estado: 'Stopped'.", "Estado del servicio: Estado: 'Running'."}, d.Seen.ToArray())
         End Using
-        Instalacion.WaitFor(Function() File.Exists(Path.Combine(Instalacion.Servicios, "proxy", "localsystem")))
         Assert.Equal("MANUAL_PROXY 10.0.0.1:3128 NULL", Proxy("localsystem"))
         Assert.Equal("3128", configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_PORT))
 
@@ -144,12 +142,11 @@ Public Class HostTests
             _proxy.btnProxyInfo.PerformClick()
             Assert.Equal("Confirmar: ¿Ejecutar INFO?", d.Seen.Last())
         End Using
-        Instalacion.WaitFor(Function() File.Exists(Path.Combine(Instalacion.Servicios, "proxy", "pos")))
         Assert.Equal("AUTOSCRIPT http://127.0.0.1/proxy.pac", Proxy("pos"))
         Using d As New Dialogs(DialogResult.Yes)
             _proxy.btnProxySin.PerformClick()
         End Using
-        Instalacion.WaitFor(Function() Proxy("pos") = "NO_PROXY")
+        Assert.Equal("NO_PROXY", Proxy("pos"))
 
         _proxy.txtProxyExcepciones.Text = "<local>;""x"
         Using d As New Dialogs(DialogResult.Yes)

@@ -40,13 +40,17 @@ Public Class ReglasTests
     Public Sub SaveLibPMChangesOnlyExistingSettingsThatGetLibConfigParamsReads()
         Dim file As String = Path.Combine(Instalacion.Root, "reglas.exe.config")
         IO.File.WriteAllText(file, "<configuration><applicationSettings><WinSvcWebApiTpvPCRedsys.Properties.Settings>" &
-                             "<setting name=""Terminal""><value>9</value></setting><setting name=""SinValor"" />" &
+                             "<setting name=""Terminal""><value>9</value></setting><!-- comentario --><setting name=""SinValor"" />" &
                              "</WinSvcWebApiTpvPCRedsys.Properties.Settings></applicationSettings></configuration>")
         Instalacion.SetPM("LIBRERIA_ALERTA_NOMBRE_FICHERO_CONFIGURACION", "reglas.exe.config")
         Try
             configDefs.SaveLibPM("Terminal", "12")
             configDefs.SaveLibPM("Nuevo", "x")
-            Dim pm = configDefs.GetLibConfigParams()
+            Dim pm As Hashtable
+            Using d As New Dialogs()
+                pm = configDefs.GetLibConfigParams()
+                Assert.Empty(d.Seen)
+            End Using
             Assert.Equal(2, pm.Count)
             Assert.Equal("12", pm("Terminal"))
             Assert.Equal("", pm("SinValor"))
@@ -71,6 +75,10 @@ Public Class ReglasTests
                 Assert.Equal({"Error: Valor numérico obligatorio"}, d.Seen.ToArray())
             End Using
             Assert.Equal("COM3:9600,N,8,1", f.txtPuertoCOM.Text)
+            f.txtPuertoCOM.Text = ""
+            f.txtCom2Digits.Text = "4"
+            Instalacion.CallPrivate(f, "txtCom2Digits_Leave", Nothing, EventArgs.Empty)
+            Assert.Equal("COM4:", f.txtPuertoCOM.Text)
         End Using
     End Sub
 

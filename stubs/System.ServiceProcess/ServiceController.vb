@@ -18,6 +18,7 @@ Public Enum ServiceControllerStatus
 End Enum
 
 Public Class ServiceController
+    Inherits System.ComponentModel.Component
     Private ReadOnly _name As String
 
     Public Sub New(ByVal name As String)

@@ -110,7 +110,7 @@ Class SisConfigWebConfig
             doc.SelectSingleNode("//" & strfSection).AppendChild(addNode)
             doc.Save(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile)
             ' The section is refreshed so ConfigurationManager returns the value just saved.
-            ConfigurationManager.RefreshSection(strfSection)
+            ConfigurationManager.RefreshSection(Replace(strfSection, "//", "/"))
         Catch ex As Exception
 
         End Try

@@ -79,9 +79,9 @@ Public NotInheritable Class UG
 
                 xs.Serialize(writer, objfDocToSerialize, xmlSerIgnoreNsp)
             End Using
-            ' A StringBuilder-backed writer declares utf-16; the declaration is relabelled, the
-            ' text stays a .NET string.
-            Return sb.ToString.Replace("utf-16", "utf-8")
+            ' A StringBuilder-backed writer declares utf-16; only the declaration is relabelled,
+            ' the text stays a .NET string.
+            Return sb.Replace("utf-16", "utf-8", 0, sb.ToString.IndexOf("?>")).ToString
 
 
         Catch ex As Exception
