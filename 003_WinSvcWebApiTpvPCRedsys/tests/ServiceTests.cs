@@ -266,7 +266,8 @@ namespace WinSvcWebApiTpvPCRedsys.Tests
             var request = new HttpRequestMessage(HttpMethod.Post, "http://localhost:" + _svc.Port + "/Venta") { Content = new StringContent("<otra/>") };
             request.Headers.Add("Origin", origin);
             IEnumerable<string> allowed;
-            return new HttpClient().SendAsync(request).Result.Headers.TryGetValues("Access-Control-Allow-Origin", out allowed) ? allowed.Single() : null;
+            using (HttpResponseMessage response = new HttpClient().SendAsync(request).Result)
+                return response.Headers.TryGetValues("Access-Control-Allow-Origin", out allowed) ? allowed.Single() : null;
         }
 
         [Fact]

@@ -118,11 +118,13 @@ int fnDllOperPinPad(const char *cImporte, const char *cFactura, const char *cTip
     operacion op;
     time_t now;
     int timeout, len;
+    unsigned espera;
 
     if (!iniciada) return -1;
     if (cXMLResp == NULL || iTamMaxResp <= 0) return -17;
     cXMLResp[0] = '\0';
-    if (segundos != NULL) sleep((unsigned)atoi(segundos));
+    /* sleep() ends early when a signal arrives (Mono's garbage collector sends them): go on. */
+    for (espera = segundos != NULL ? (unsigned)atoi(segundos) : 0; espera > 0; espera = sleep(espera));
     if (what == NULL) what = "DENEGADA";
 
     if (strncmp(what, "ERROR:", 6) == 0) {
