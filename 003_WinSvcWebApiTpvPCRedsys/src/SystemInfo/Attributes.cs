@@ -25,7 +25,7 @@ namespace SystemInfo
 
         public static string get_module_version()
         {
-            string strResult = string.Empty; ;
+            string strResult = string.Empty;
 
             try
             {

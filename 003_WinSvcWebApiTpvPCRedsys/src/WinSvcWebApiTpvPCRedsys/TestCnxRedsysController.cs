@@ -20,10 +20,8 @@ namespace WinSvcWebApiTpvPCRedsys
                 string strMsgError = string.Empty;
                 Uri destino = null;
 
-                XmlSerializer serializer;
-                serializer = new XmlSerializer(typeof (requestOperacion));
-                StringReader reader; 
-                reader = new StringReader(RequestContent);
+                XmlSerializer serializer = new XmlSerializer(typeof(requestOperacion));
+                StringReader reader = new StringReader(RequestContent);
                 Peticion = (requestOperacion)serializer.Deserialize(reader);
 
 				if (string.IsNullOrEmpty(Peticion.url) == true)
@@ -63,7 +61,7 @@ namespace WinSvcWebApiTpvPCRedsys
             return valid;
         }
 
-        public HttpResponseMessage Post(HttpRequestMessage PeticionVenta)
+        public HttpResponseMessage Post(HttpRequestMessage PeticionTest)
         {            
             requestOperacion requestTest = null;
             responseOperacion respuesta = new responseOperacion();
@@ -74,7 +72,7 @@ namespace WinSvcWebApiTpvPCRedsys
 
             try
             {
-                string requestContent = PeticionVenta.Content.ReadAsStringAsync().Result;
+                string requestContent = PeticionTest.Content.ReadAsStringAsync().Result;
                 Program.log.Info("=>Recibida petición de test de aplicación cliente.");
                 Program.log.Info("\r\n" + requestContent);
              
