@@ -134,7 +134,7 @@ Public Class MainMDI
     Private Function StartTrazas() As Boolean
         ' Traces run only when this parameter is exactly "1"; any other value, including empty,
         ' turns them off and reports success.
-        Dim strNumCfg As String = configDefs.GetPM(13, False)
+        Dim strNumCfg As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.TRAZAS_ACTIVAS, False)
         If strNumCfg <> "1" Then Return True
 
         ' Double-checked lock: the outer test avoids locking once traces exist, and the inner test
@@ -185,7 +185,7 @@ Public Class MainMDI
         On Error Resume Next
         Dim strSTr As String = ""
         Dim bHayTr As Boolean = False
-        strSTr = configDefs.GetPM(13, False)
+        strSTr = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.TRAZAS_ACTIVAS, False)
         If strSTr <> "1" Then Exit Sub
 
         ' Starts tracing lazily, so a trace can be written even before InicializacionSistema runs.

@@ -115,7 +115,7 @@ Friend Class configDefs
 
         ' Static: read on the first call only, so a later change of
         ' LIBRERIA_ALERTA_RUTA_INSTALACION is not seen until the process restarts.
-        Static strPath As String = GetPM(0)
+        Static strPath As String = GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_RUTA_INSTALACION)
 
         ' If strfFile is itself a rooted path, Path.Combine returns it unchanged and the install
         ' folder is ignored.
@@ -123,29 +123,26 @@ Friend Class configDefs
     End Function
 
     Private Shared Function GetLibFileConfigFullName() As String
-        ' The literal indices below are IDX_REQ_APP_SETTINGS values: 2 configuration file, 3 log,
-        ' 5 uninstaller, 4 installer, 1 EXE, 7 latent DLL. Reordering the enum changes which file
-        ' each returns.
-        Return GetLib_FileFullName(GetPM(2))
+        Return GetLib_FileFullName(GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_FICHERO_CONFIGURACION))
     End Function
 
     Friend Shared Function GetLibFileLogFullName() As String
-        Return GetLib_FileFullName(GetPM(3))
+        Return GetLib_FileFullName(GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_FICHERO_LOG))
     End Function
 
     Friend Shared Function GetLibFileDesinstaladorFullName() As String
-        Return GetLib_FileFullName(GetPM(5))
+        Return GetLib_FileFullName(GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_FICHERO_DESINSTALADOR_SERVICIO))
     End Function
 
     Friend Shared Function GetLibFileInstaladorFullName() As String
-        Return GetLib_FileFullName(GetPM(4))
+        Return GetLib_FileFullName(GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_FICHERO_INSTALADOR_SERVICIO))
     End Function
 
     Friend Shared Function GetLibFileExeFullName() As String
-        Return GetLib_FileFullName(GetPM(1))
+        Return GetLib_FileFullName(GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_FICHERO_EXE))
     End Function
     Friend Shared Function GetLibFileDllLatenteFullName() As String
-        Return GetLib_FileFullName(GetPM(7))
+        Return GetLib_FileFullName(GetPM(IDX_REQ_APP_SETTINGS.LIBRERIA_REDSYS_NOMBRE_FICHERO_DLL_LATENTE))
     End Function
     ''' <summary>
     ''' Changes only a setting that already exists with a value element; otherwise the file is left
