@@ -72,7 +72,7 @@ Public Class MisDevices
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Excepción", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(SisTrazasGen.NIVEL_TRAZAS.EXCEP, ex.ToString)
+            MainMDI.DoTrace(SisTrazasGen.NIVEL_TRAZAS.ERROR, ex.ToString)
         End Try
     End Sub
 End Class

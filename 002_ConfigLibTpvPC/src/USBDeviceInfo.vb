@@ -36,7 +36,7 @@ Public Class USBDeviceInfo
                 End Using
             End Using
         Catch ex As Exception
-            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERR, "GetUSBDevices " & ex.ToString())
+            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERROR, "GetUSBDevices " & ex.ToString())
             Return Nothing
         End Try
         Return devices

@@ -218,7 +218,7 @@ Friend Class configDefs
             MessageBox.Show(ex.Message, "VALIDACIÓN",
                             MessageBoxButtons.OK,
                             MessageBoxIcon.Exclamation)
-            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERRORS,
+            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERROR,
                         ex.ToString)
         End Try
         Return hstConfigParamsLoaded

@@ -66,7 +66,7 @@ Public Class frmCfgLib
             ' Failures return 'Error: ...' instead of throwing, so the version box still fills.
             Return v.FileDescription & "-" & v.FileVersion
         Catch ex As Exception
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, ex.ToString())
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, ex.ToString())
             Return "Error: " & ex.Message
         End Try
     End Function
@@ -182,7 +182,7 @@ Public Class frmCfgLib
             Me.Cursor = Cursors.Default
             MessageBox.Show(ex.Message, "Excepción", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, ex.ToString())
+            MainMDI.DoTrace(NIVEL_TRAZAS.INFO, ex.ToString())
         End Try
         Me.Cursor = Cursors.Default
 
@@ -204,7 +204,7 @@ Public Class frmCfgLib
             strError = "Problema de configuración. Faltan datos de conexión al servicio."
             MessageBox.Show(strError, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strfTitulo & strError)
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strfTitulo & strError)
 
             Exit Sub
         End If
@@ -254,7 +254,7 @@ Public Class frmCfgLib
         Catch ex As Exception
             'Si se cuelga en el Postasync o en el ReadAsString dentro del USING, además del cn.Text(txtdirlisten.text) sigue haciendo un POST y hasta que no vuelve, no salta la excepcion ( que previamente se ve que si se ha planteado).
             MessageBox.Show(If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, ex.ToString), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strfTitulo & ex.ToString())
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strfTitulo & ex.ToString())
         Finally
             ' Stops the clock when the call threw before reaching Stop.
             If m_sTTakenCallWS.IsRunning Then m_sTTakenCallWS.Stop()
@@ -275,10 +275,10 @@ Public Class frmCfgLib
             strError = "Sin respuesta en " & vbCrLf & vbCrLf & m_URL_TestCnxRedsys
             MessageBox.Show(strError, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strfTitulo & strError)
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strfTitulo & strError)
             Return False
         Else
-            MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strfTitulo & "****Tenemos respuesta  (Ttaken=" & m_sTTakenCallWS.ElapsedMilliseconds.ToString() & ")")
+            MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strfTitulo & "****Tenemos respuesta  (Ttaken=" & m_sTTakenCallWS.ElapsedMilliseconds.ToString() & ")")
 
             If m_HttpResponse.IsSuccessStatusCode Then
                 Dim doc As XmlDocument = New XmlDocument()
@@ -286,7 +286,7 @@ Public Class frmCfgLib
                     doc.LoadXml(strfRsp)
                     Dim strrespuestaFmted As String = "" & vbCrLf & vbTab & strfRsp.Replace("><", ">" & vbCrLf & vbTab & "<")
 
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strfTitulo & "****RSP  " & strrespuestaFmted)
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strfTitulo & "****RSP  " & strrespuestaFmted)
                     Dim inum As Integer = 0
                     Dim strFieldValue As String = ""
                     Dim strFieldName As String = ""
@@ -321,7 +321,7 @@ Public Class frmCfgLib
                         strRdoTipo = "Prueba OK"
                         MessageBox.Show(strRsp, strRdoTipo, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                        MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strfTitulo & strRsp)
+                        MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strfTitulo & strRsp)
 
 
                     Else
@@ -329,7 +329,7 @@ Public Class frmCfgLib
 
                         MessageBox.Show(strRsp, strRdoTipo, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-                        MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strfTitulo & strRsp)
+                        MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strfTitulo & strRsp)
                     End If
                 Catch ex As Exception
                     strError = "Excepción producida en " & vbCrLf & vbCrLf & m_URL_TestCnxRedsys & vbCrLf & vbCrLf & vbCrLf & ex.Message
@@ -337,7 +337,7 @@ Public Class frmCfgLib
                     MessageBox.Show(strError, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     strError = strError & " --Ttaken=" & m_sTTakenCallWS.ElapsedMilliseconds.ToString & "   Excep completa: " & ex.ToString()
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strfTitulo & strError)
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strfTitulo & strError)
                 End Try
             Else
                 strError = "Problemas con la respuesta en " & vbCrLf & vbCrLf & m_URL_TestCnxRedsys & vbCrLf & vbCrLf & vbCrLf & "Código HTTP devuelto: " & CInt(m_HttpResponse.StatusCode) & " - '" & m_HttpResponse.StatusCode.ToString() & "' "
@@ -345,7 +345,7 @@ Public Class frmCfgLib
                 MessageBox.Show(strError, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 strError = strError & "  --Traza Full HttpResponse: " & m_HttpResponse.ToString
-                MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strfTitulo & strError)
+                MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strfTitulo & strError)
             End If
         End If
 
@@ -404,7 +404,7 @@ Public Class frmCfgLib
                 ' when no service of that name exists.
                 ConfigLibSrvController.Status.ToString()
             Catch excSrv As Exception
-                MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorBase & excSrv.ToString() & "--- Servicio no instalado")
+                MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorBase & excSrv.ToString() & "--- Servicio no instalado")
                 'Servicio no instalado.
                 Dim str As Object = ""
                 If bfSoloCheckST Then
@@ -447,10 +447,10 @@ Public Class frmCfgLib
             Dim strEstado As String = "Estado: '" & ConfigLibSrvController.Status.ToString() & "'."
             MessageBox.Show(strEstado, "Estado del servicio", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-            MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strErrorBase & strEstado & " - Estado del servicio")
+            MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strErrorBase & strEstado & " - Estado del servicio")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Estado del servicio - ERROR ", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorBase & ex.ToString())
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorBase & ex.ToString())
 
         Finally
             If ConfigLibSrvController IsNot Nothing Then ConfigLibSrvController.Dispose()
@@ -495,7 +495,7 @@ Public Class frmCfgLib
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorBase & ex.ToString())
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorBase & ex.ToString())
         End Try
         Me.Cursor = Cursors.Default
 
@@ -510,12 +510,12 @@ Public Class frmCfgLib
                 System.Diagnostics.Process.Start(strFullFicheroTrzServ)
             Else
                 MessageBox.Show("No existe el fichero " & strFullFicheroTrzServ, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorBase & "No existe el fichero " & strFullFicheroTrzServ)
+                MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorBase & "No existe el fichero " & strFullFicheroTrzServ)
             End If
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorBase & ex.ToString())
+            MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorBase & ex.ToString())
         End Try
         Me.Cursor = Cursors.Default
     End Sub
@@ -638,12 +638,12 @@ Public Class frmCfgLib
                     configDefs.SaveLibPM(LIB_PM.PuertoComunicaciones.ToString(), txtPuertoCOM.Text)
                     MessageBox.Show("Parámetros guardados correctamente.", "Guardar config", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strErrorbase & LIB_PM.CodComercio.ToString() & "->" & txtComercio.Text)
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strErrorbase & LIB_PM.CodComercio.ToString() & "->" & txtComercio.Text)
                     ' The signing key is never written to the trace.
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strErrorbase & LIB_PM.ClaveFirma.ToString() & "->" & "****")
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strErrorbase & LIB_PM.VersionProtocoloTpvPC.ToString() & "->" & txtVersion.Text)
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strErrorbase & LIB_PM.Terminal.ToString() & "->" & txtTerminal.Text)
-                    MainMDI.DoTrace(NIVEL_TRAZAS.APP_DETAIL, strErrorbase & LIB_PM.PuertoComunicaciones.ToString() & "->" & txtPuertoCOM.Text)
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strErrorbase & LIB_PM.ClaveFirma.ToString() & "->" & "****")
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strErrorbase & LIB_PM.VersionProtocoloTpvPC.ToString() & "->" & txtVersion.Text)
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strErrorbase & LIB_PM.Terminal.ToString() & "->" & txtTerminal.Text)
+                    MainMDI.DoTrace(NIVEL_TRAZAS.INFO, strErrorbase & LIB_PM.PuertoComunicaciones.ToString() & "->" & txtPuertoCOM.Text)
 
 
                     'Parámetros guardados OK en el fichero. Ahora actuamos para que se recargue la configuración:
@@ -662,7 +662,7 @@ Public Class frmCfgLib
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-                    MainMDI.DoTrace(NIVEL_TRAZAS.ERR, strErrorbase & ex.ToString())
+                    MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorbase & ex.ToString())
                 End Try
 
             End If

@@ -153,7 +153,7 @@ Public Class frmCfgProxy
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.err, cFunc & ex.ToString)
+            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERROR, cFunc & ex.ToString)
 
         End Try
         ' The cursor is reset here as well, so it is restored after an exception too.
@@ -210,7 +210,7 @@ Public Class frmCfgProxy
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.err, cFunc & ex.ToString)
+            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERROR, cFunc & ex.ToString)
 
         End Try
         Me.Cursor = Cursors.Default
@@ -307,7 +307,7 @@ Public Class frmCfgProxy
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.err, cFunc & ex.ToString)
+            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERROR, cFunc & ex.ToString)
 
         End Try
         Me.Cursor = Cursors.Default
@@ -349,7 +349,7 @@ Public Class frmCfgProxy
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.err, cFunc & ex.ToString)
+            MainMDI.DoTrace(SistemaTrazas.SisTrazasGen.NIVEL_TRAZAS.ERROR, cFunc & ex.ToString)
         End Try
         Me.Cursor = Cursors.Default
 

@@ -13,10 +13,6 @@ Friend Class SisTrazasGen
         INFO = 4
         DEBUG = 5 'debug
         ALL = 6 'debug 
-        ERR = [ERROR]
-        ERRORS = [ERROR]
-        EXCEP = [ERROR]
-        APP_DETAIL = INFO
     End Enum
     ''' <summary>
     ''' The base class writes nothing. A subclass must override this to produce output.
