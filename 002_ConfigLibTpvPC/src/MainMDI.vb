@@ -40,7 +40,6 @@ Public Class MainMDI
             strError &= " sender.ToString= " & sender.ToString & ";"
             strError &= " sender.GetType().ToString= " & sender.GetType().ToString & ";"
         End If
-        Dim strExcepLogFile As String = ".\" & "Excep_" & Now.ToString("yyMMdd") & ".txt"
 
 
         ' The dialog shows only the messages; the stack trace is added afterwards, so it goes to
@@ -79,7 +78,6 @@ Public Class MainMDI
                 .UseShellExecute = False
                 .RedirectStandardError = True
                 .RedirectStandardOutput = True
-                .UseShellExecute = False
                 .CreateNoWindow = False
 
                 logLine = "-FileName:" & .FileName & vbCrLf &

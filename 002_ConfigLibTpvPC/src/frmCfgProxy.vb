@@ -52,25 +52,18 @@ Public Class frmCfgProxy
     End Sub
 
     Private Sub FillCtls()
-        Dim req As configDefs.IDX_REQ_APP_SETTINGS
-        req = configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_IP
-        txtProxyIP.Text = configDefs.GetPM(req, False)
-        req = configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_PORT
-        txtProxyPort.Text = configDefs.GetPM(req, False)
-        req = configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_EXCEPCIONES
-        txtProxyExcepciones.Text = configDefs.GetPM(req, False)
+        txtProxyIP.Text = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_IP, False)
+        txtProxyPort.Text = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_PORT, False)
+        txtProxyExcepciones.Text = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.PROXY_MANUAL_EXCEPCIONES, False)
 
-        req = configDefs.IDX_REQ_APP_SETTINGS.PROXY_AUTOSCRIPT_URL_FICHERO
-        txtProxyURLFichero.Text = configDefs.GetPM(req, False)
+        txtProxyURLFichero.Text = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.PROXY_AUTOSCRIPT_URL_FICHERO, False)
 
-        req = configDefs.IDX_REQ_APP_SETTINGS.CREDENCIALES_SRV_USUARIO
-        txtCredenSrvUser.Text = configDefs.GetPM(req, False)
+        txtCredenSrvUser.Text = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.CREDENCIALES_SRV_USUARIO, False)
         If Trim(txtCredenSrvUser.Text) = "" Then
             txtCredenSrvUser.Text = USER_SYSTEM_DEF
         End If
-        req = configDefs.IDX_REQ_APP_SETTINGS.CREDENCIALES_SRV_PASSWORD
         ' The stored password is turned back into readable text for the box.
-        txtCredenSrvPassw.Text = MyMagic.GetWhitePass(configDefs.GetPM(req, False))
+        txtCredenSrvPassw.Text = MyMagic.GetWhitePass(configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.CREDENCIALES_SRV_PASSWORD, False))
 
         Me.HScroll = False
 

@@ -38,8 +38,6 @@ Class SisConfigWebConfig
                             ByVal strfValDef As String, ByVal strfSection As String,
                             ByVal bfMustBeNumeric As Boolean) As String
         Dim sVal As String = ""
-        Dim key As String = strfKey
-        Dim valDef As String = strfValDef
 
         Try
             ' Get the AppSettings section, read from the file that SaveKey writes, so that what it
@@ -48,13 +46,13 @@ Class SisConfigWebConfig
             Dim Section As KeyValueConfigurationCollection =
                 CType(ConfigurationManager.OpenMappedExeConfiguration(map, ConfigurationUserLevel.None).GetSection(strfSection), AppSettingsSection).Settings
 
-            If Section(key) Is Nothing = False Then
+            If Section(strfKey) Is Nothing = False Then
                 ' Display the key and value pair if the KeyValuePair exists.
-                sVal = Section(key).Value
+                sVal = Section(strfKey).Value
             Else
                 ' Add the KeyValuePair if it does not exist.
-                sVal = valDef
-                SaveKey(key, sVal, strfSection)
+                sVal = strfValDef
+                SaveKey(strfKey, sVal, strfSection)
 
                 Return sVal
             End If
@@ -66,17 +64,17 @@ Class SisConfigWebConfig
             End If
 
             'Comprobar si debe ser numérico, si el actual no lo es y el valor por defecto sí
-            If bfMustBeNumeric AndAlso IsNumeric(valDef) AndAlso Not IsNumeric(sVal) Then
+            If bfMustBeNumeric AndAlso IsNumeric(strfValDef) AndAlso Not IsNumeric(sVal) Then
 
                 'Asignar por defecto a actual
-                sVal = valDef
-                SaveKey(key, sVal, strfSection)
+                sVal = strfValDef
+                SaveKey(strfKey, sVal, strfSection)
             End If
 
 
         Catch ex As Exception
-            sVal = valDef
-            SaveKey(key, sVal, strfSection)
+            sVal = strfValDef
+            SaveKey(strfKey, sVal, strfSection)
         End Try
 
         Return sVal

@@ -85,8 +85,6 @@ Public NotInheritable Class UG
 
 
         Catch ex As Exception
-            Dim strError As String
-            strError = ex.Message
         End Try
         Return ""
     End Function
