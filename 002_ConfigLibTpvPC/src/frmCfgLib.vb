@@ -8,10 +8,8 @@ Imports System.Drawing.Drawing2D
 Imports System.Runtime.InteropServices
 
 Imports log4net
-Imports logModule.ComLogModule
 Imports ConfigLibTpvPC.SistemaTrazas.SisTrazasGen
 Imports ConfigLibTpvPC.UsoGeneral
-Imports ConfigLibTpvPC.UI.AppDefs
 
 Public Class frmCfgLib
     ''' <summary>
@@ -60,9 +58,7 @@ Public Class frmCfgLib
     Private Function GetVersionInfo(f As String) As String
         Try
             'not working in installShield - false 
-            Dim objFile = System.Diagnostics.FileVersionInfo.GetVersionInfo(f)
-            Dim v As FileVersionInfo
-            v = System.Diagnostics.FileVersionInfo.GetVersionInfo(f)
+            Dim v As FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(f)
             ' Failures return 'Error: ...' instead of throwing, so the version box still fills.
             Return v.FileDescription & "-" & v.FileVersion
         Catch ex As Exception
@@ -101,7 +97,6 @@ Public Class frmCfgLib
             txtV.Left = 0
             txtV.Multiline = True
             txtV.BackColor = Color.GhostWhite
-            Dim appPath = UG.GetAppPath()
 
             txtV.Text = "Librería Alerta Versión: " & GetVersionInfo(strAppName) & vbCrLf & _
                 "Librerías Redsýs Versión: " & GetVersionInfo(libLatenteFullName) & vbCrLf & _
@@ -191,7 +186,7 @@ Public Class frmCfgLib
 
 #End Region
 
-#Region "TestRedISYS"
+#Region "TestRedsys"
     Public Sub DoTestCnxRedsys()
 
         Dim strfTitulo As String = "DoTestCnxRedsys- "
@@ -212,27 +207,27 @@ Public Class frmCfgLib
         Try
             Using _Client As New HttpClient()
 
-                Dim strUrlWS_PMS As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.URL_CHEQUEAR_REDSYS, False)
-                Dim timeOutWS_PMS As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SEGUNDOS_TIEMPO_MAXIMO_ESPERA_RESPUESTA_TEST_URL_REDSYS, True)
-                Dim strUrlWS_TestBBDD As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.FUNCION_TEST_WS, False)
+                Dim strUrlChequearRedsys As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.URL_CHEQUEAR_REDSYS, False)
+                Dim strTimeOutTest As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SEGUNDOS_TIEMPO_MAXIMO_ESPERA_RESPUESTA_TEST_URL_REDSYS, True)
+                Dim strFuncionTest As String = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.FUNCION_TEST_WS, False)
 
                 ' The setting is in seconds. A non-numeric value makes CInt throw, which ends in
                 ' the catch below.
                 Dim currentTimeOutWS As TimeSpan =
-                            TimeSpan.FromSeconds(CInt(timeOutWS_PMS))
+                            TimeSpan.FromSeconds(CInt(strTimeOutTest))
 
-                m_URL_TestCnxRedsys = "http://" & txtDirListen.Text & ":" & txtPortListen.Text & "/" & strUrlWS_TestBBDD
+                m_URL_TestCnxRedsys = "http://" & txtDirListen.Text & ":" & txtPortListen.Text & "/" & strFuncionTest
                 strfTitulo = strfTitulo & m_URL_TestCnxRedsys
 
-                Dim objRedsysTestBBDD As New requestOperacion()
+                Dim objRequestTest As New requestOperacion()
 
 
                 '**********************************************************************
                 '*** Peticion 
-                objRedsysTestBBDD.url = strUrlWS_PMS
-                ' URL_WS_PMS travels inside the request body. The request itself goes to the local
-                ' listener URL built above.
-                Dim strxml As String = UG.XmlObj2String(objRedsysTestBBDD, objRedsysTestBBDD.ReqRootNodeName)
+                objRequestTest.url = strUrlChequearRedsys
+                ' URL_CHEQUEAR_REDSYS travels inside the request body. The request itself goes to the
+                ' local listener URL built above.
+                Dim strxml As String = UG.XmlObj2String(objRequestTest, objRequestTest.ReqRootNodeName)
                 Dim otestRedsysFullREq As StringBuilder = New StringBuilder()
                 otestRedsysFullREq.Append(strxml)
                 ' The body is sent as raw UTF-8 bytes, and ByteArrayContent adds no Content-Type
@@ -262,7 +257,7 @@ Public Class frmCfgLib
 
     End Sub
 
-    Private Function TrataRsp(ByVal strfRsp As Object) As Boolean
+    Private Function TrataRsp(ByVal strfRsp As String) As Boolean
 
 
         Dim strError As String = ""
@@ -291,12 +286,12 @@ Public Class frmCfgLib
                     Dim strFieldValue As String = ""
                     Dim strFieldName As String = ""
                     Dim workNode As XmlNode = Nothing
-                    Dim objauthWS_PMSRsp As New responseOperacion()
+                    Dim objResponseTest As New responseOperacion()
                     For inum = 0 To Convert.ToInt32(responseOperacion.FIELDS_NAME.EndOfFields) - 1
                         strFieldName = [Enum].GetName(GetType(responseOperacion.FIELDS_NAME), inum)    'nombre de los campos. en realidad no lo usamos por que realmente vamos a tomar la información de su respuesta xml (por tag getelementbyname)
                         'el codigoProducto trae 2 hijos, el value="7" y el "mensaje" txtAddOnInf. hemos de recuperar estos datos del "hijo" (value + mensaje)
 
-                        workNode = doc.SelectSingleNode(".//" & Convert.ToString(strFieldName))
+                        workNode = doc.SelectSingleNode(".//" & strFieldName)
                         ' The enum name is the element searched for anywhere in the document, so
                         ' each FIELDS_NAME member must match a response tag. Only the first
                         ' child's Value is taken: a text child gives its text, an element child
@@ -308,16 +303,16 @@ Public Class frmCfgLib
                             strFieldValue = ""  'si el campo no llega en la respuesta, lo dejamos en blanco para que se cargue el vacio pero nunca una respuesta basura de otros campos o historico.;
                         End If
 
-                        objauthWS_PMSRsp.SetById(inum, strFieldValue)
+                        objResponseTest.SetById(inum, strFieldValue)
 
                     Next
                     ' True means the XML parsed, not that the test passed. A codigoRespuesta other
                     ' than 'OK' still returns True.
                     bRdo = True
                     Dim strRdoTipo As String
-                    strRsp = "RESPUESTA del SERVICIO " & vbCrLf & vbCrLf & m_URL_TestCnxRedsys & vbCrLf & vbCrLf & vbCrLf & "'" & objauthWS_PMSRsp.ToString & "'"
+                    strRsp = "RESPUESTA del SERVICIO " & vbCrLf & vbCrLf & m_URL_TestCnxRedsys & vbCrLf & vbCrLf & vbCrLf & "'" & objResponseTest.ToString & "'"
 
-                    If objauthWS_PMSRsp.resultado.codigoRespuesta = "OK" Then
+                    If objResponseTest.resultado.codigoRespuesta = "OK" Then
                         strRdoTipo = "Prueba OK"
                         MessageBox.Show(strRsp, strRdoTipo, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -390,11 +385,9 @@ Public Class frmCfgLib
     Public Sub StartStopService(bfWantStop As Boolean, bfSoloCheckST As Boolean)
         Dim strErrorBase = "StartStopService - WantStop: " & CStr(bfWantStop) & " - SoloCheckSt: " & CStr(bfSoloCheckST) & " - "
         Dim strNomService As String
-        Dim strSERVICE_NOT_INSTALLED As String
-        Dim ConfigLibSrvController As System.ServiceProcess.ServiceController
+        Dim ConfigLibSrvController As System.ServiceProcess.ServiceController = Nothing
         Try
             strNomService = configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.LIBRERIA_ALERTA_NOMBRE_SERVICIO_WINDOWS, False)
-            strSERVICE_NOT_INSTALLED = "Servicio no instalado"
 
             ConfigLibSrvController = New System.ServiceProcess.ServiceController(strNomService)
 
@@ -406,7 +399,7 @@ Public Class frmCfgLib
             Catch excSrv As Exception
                 MainMDI.DoTrace(NIVEL_TRAZAS.ERROR, strErrorBase & excSrv.ToString() & "--- Servicio no instalado")
                 'Servicio no instalado.
-                Dim str As Object = ""
+                Dim str As String = ""
                 If bfSoloCheckST Then
                     str = "Comprobando estado... "
                 Else
@@ -426,7 +419,7 @@ Public Class frmCfgLib
 
             If Not bfSoloCheckST Then
                 ' Timeout in seconds; a non-numeric setting throws into the outer catch.
-                Dim timeoutServiceWS_PMS As TimeSpan = TimeSpan.FromSeconds(CInt(configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SEGUNDOS_TIEMPO_MAXIMO_ESPERA_ESTADO_SERVICIO, True)))
+                Dim timeoutEstadoServicio As TimeSpan = TimeSpan.FromSeconds(CInt(configDefs.GetPM(configDefs.IDX_REQ_APP_SETTINGS.SEGUNDOS_TIEMPO_MAXIMO_ESPERA_ESTADO_SERVICIO, True)))
 
                 If bfWantStop Then
                     ' Only a Running, stoppable service is stopped, and only a Stopped one is
@@ -434,13 +427,13 @@ Public Class frmCfgLib
                     ' WaitForStatus throws on timeout, and the outer catch reports it.
                     If ConfigLibSrvController.Status = ServiceProcess.ServiceControllerStatus.Running AndAlso ConfigLibSrvController.CanStop Then
                         ConfigLibSrvController.Stop()
-                        ConfigLibSrvController.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, timeoutServiceWS_PMS)
+                        ConfigLibSrvController.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, timeoutEstadoServicio)
                     End If
                 Else
                     If ConfigLibSrvController.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
                         'Start the service if the current status is stopped.
                         ConfigLibSrvController.Start()
-                        ConfigLibSrvController.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, timeoutServiceWS_PMS)
+                        ConfigLibSrvController.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, timeoutEstadoServicio)
                     End If
                 End If
             End If
@@ -460,15 +453,11 @@ Public Class frmCfgLib
         InstallDesinstall("", False)
     End Sub
     Private Sub InstallDesinstall(strfExtraTxt As String, bfIsInstall As Boolean)
-        Dim strAux As String
         Dim strNomAccion As String
         Dim strErrorBase As String
         Dim strFullNameFicheroAccion As String
-        strNomAccion = ""
-
-        strAux = If(bfIsInstall, "Instalar ", "Desinstalar ")
-        strNomAccion = strAux
-        strErrorBase = strAux
+        strNomAccion = If(bfIsInstall, "Instalar ", "Desinstalar ")
+        strErrorBase = strNomAccion
 
         Me.Cursor = Cursors.WaitCursor
         Try
@@ -698,9 +687,8 @@ Public Class frmCfgLib
         ValorGenObligat(txtComercio)
     End Sub
     Private Sub btnConfigProxy_Click(sender As Object, e As EventArgs)
-        Dim visorNFini As frmCfgProxy
-        visorNFini = New frmCfgProxy(Me)
-        visorNFini.ShowDialog()
+        Dim frmProxy As New frmCfgProxy(Me)
+        frmProxy.ShowDialog()
 
     End Sub
     Private Sub txtVersion_Leave(sender As Object, e As EventArgs) Handles txtVersion.Leave
