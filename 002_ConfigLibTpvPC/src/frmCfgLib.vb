@@ -25,12 +25,6 @@ Public Class frmCfgLib
         PuertoEscucha
         PuertoComunicaciones
     End Enum
-    Public Enum OPCION_PROXY
-        INFO = 0
-        NO_PROXY = 1        'Sin proxy, conectar directamente con el destino
-        MANUAL_PROXY = 2    'El proxy lo indicamos explicitamente y no recuperamos nada del current user profile. (IP real del PC cliente será la que corresponda a su configuracion). Posible funcionamiento/fallo por proteccion de proxy (recibe la comunicación pero no permite transmitirla al destino)
-        AUTOSCRIPT = 3   'El proxy lo obtenemos del current user profile
-    End Enum
     Private m_HttpResponse As HttpResponseMessage = Nothing
 
 
