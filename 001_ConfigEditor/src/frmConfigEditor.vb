@@ -7,7 +7,7 @@ Public Class frmConfigEditor
     Inherits System.Windows.Forms.Form
 
     Private _configFilename As String = ""
-    Private _mbCamiosPendientes As Boolean
+    Private _mbCambiosPendientes As Boolean
     Private m_lstSeccXML2Select As New List(Of String)
 
     'Reagrupar las propiedades: guardar la seccion/categoria que se origina con los distintos nodos del XML para así usarlos filtrando 
@@ -18,10 +18,10 @@ Public Class frmConfigEditor
     'tipo: cambios sin guardar, están perdiéndose ¿Grabar?
     Private Property m_bCambiosPendientes As Boolean
         Get
-            Return _mbCamiosPendientes
+            Return _mbCambiosPendientes
         End Get
         Set(ByVal value As Boolean)
-            _mbCamiosPendientes = value
+            _mbCambiosPendientes = value
         End Set
     End Property
 
