@@ -62,7 +62,7 @@ Public Class MainMDI
     ''' started and ended, whatever its exit code.
     ''' </summary>
     Friend Function ExecuteProgram(ByVal sExe As String, ByVal hideMe As Boolean, ByVal f As Form) As Boolean
-        Dim sRet As Boolean = False
+        Dim bRet As Boolean = False
         Dim procRunner As Process = Nothing
         Dim logLine As String = ""
         Dim sConfigFile As String = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
@@ -97,7 +97,7 @@ Public Class MainMDI
                 procRunner.BeginErrorReadLine()
                 procRunner.StandardOutput.ReadToEnd()
                 procRunner.WaitForExit()
-                sRet = True
+                bRet = True
             Else
                 MessageBox.Show("Error arrancando aplicación " & sExe, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
@@ -125,7 +125,7 @@ Public Class MainMDI
         End If
 
 
-        Return sRet
+        Return bRet
 
 
     End Function
