@@ -35,8 +35,7 @@ Namespace SistemaTrazas
         Public Sub SetNewFile(ByVal strfNewFile As String)
             Try
                 Dim appender As FileAppender =
-                    TryCast(CType(LogManager.GetRepository(), log4net.Repository.Hierarchy.Hierarchy).Root.Appenders.OfType(Of FileAppender)().FirstOrDefault(),
-                        FileAppender)
+                    CType(LogManager.GetRepository(), log4net.Repository.Hierarchy.Hierarchy).Root.Appenders.OfType(Of FileAppender)().FirstOrDefault()
 
                 appender.File = strfNewFile
                 appender.ActivateOptions()
